@@ -30,8 +30,9 @@ Public Class Form1Tests
     ''' <summary>
     ''' The names of the enabled buttons, but Close, which always is.
     ''' </summary>
-    Private Function EnabledButtons() As String
-        Return String.Join(" ", {"bnInit", "bnCapture", "bnStop", "bnSaveLaw", "bnShutdown"}.Where(Function(n) m_Form.Controls(n).Enabled))
+    Private Function EnabledButtons(Optional form As Form = Nothing) As String
+        form = If(form, m_Form)
+        Return String.Join(" ", {"bnInit", "bnCapture", "bnStop", "bnSaveLaw", "bnShutdown"}.Where(Function(n) form.Controls(n).Enabled))
     End Function
 
     Private Function Model() As String
@@ -74,14 +75,12 @@ Public Class Form1Tests
         AddHandler poll.Tick, Sub()
                                   poll.Stop()
                                   Dim main = CType(Application.OpenForms(0), Form1)
-                                  opened = String.Join(" ", main.Controls("lbModel").Text, main.Controls("bnInit").Enabled,
-                                                       main.Controls("bnCapture").Enabled, main.Controls("bnStop").Enabled,
-                                                       main.Controls("bnSaveLaw").Enabled, main.Controls("bnShutdown").Enabled)
+                                  opened = main.Controls("lbModel").Text & ": " & EnabledButtons(main)
                                   main.Close()
                               End Sub
         poll.Start()
         GetType(Form1).Assembly.EntryPoint.Invoke(Nothing, {New String() {}})
-        Assert.Equal("Demo True False False False False", opened)
+        Assert.Equal("Demo: bnInit", opened)
     End Sub
 
     <Theory>
