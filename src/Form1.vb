@@ -63,9 +63,8 @@ Public Class Form1
         Dim iMode As Integer = LaSDK_Class.SET_TL_MODE
         Dim ithreshold As Integer, trigPos As Integer, ret As Boolean
 
-        ' 503 is HW_200M_9CH. It matches the 200 MHz rate set below and the nine channels drawn in
-        ' Form1_Paint.
-        ulaSDKSetHwInfo(iMode, 503)
+        ' HW_200M_9CH matches the 200 MHz rate set below and the nine channels drawn in Form1_Paint.
+        ulaSDKSetHwInfo(iMode, LA_HW_MODE.HW_200M_9CH)
 
         'Get Max Samples
         ithreshold = ulaSDKGetMaxSamplesNum()

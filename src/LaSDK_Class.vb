@@ -157,7 +157,7 @@ Public Class LaSDK_Class
     Public Shared Function ulaSDKGetChData(ByVal iCh As Integer, ByVal pUserData() As UInteger, ByRef lpiSize As Integer, ByVal iStartSamplePos As Integer) As Boolean
     End Function
     ''' <summary>
-    ''' iValue is passed by reference. When Form1 passes a literal, VB copies it into a temporary,
+    ''' iValue is passed by reference. When Form1 passes a constant, VB copies it into a temporary,
     ''' so any value written back is lost.
     ''' </summary>
     <DllImport("LASDK.dll")> _
