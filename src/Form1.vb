@@ -61,16 +61,16 @@ Public Class Form1
 
     Private Sub bnCapture_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles bnCapture.Click
         Dim iMode As Integer = LaSDK_Class.SET_TL_MODE
-        Dim ithreshold As Integer, trigPos As Integer, ret As Boolean
+        Dim iMaxSamples As Integer, iLevel As Integer, ret As Boolean
 
         ' HW_200M_9CH matches the 200 MHz rate set below and the nine channels drawn in Form1_Paint.
         ulaSDKSetHwInfo(iMode, LA_HW_MODE.HW_200M_9CH)
 
         'Get Max Samples
-        ithreshold = ulaSDKGetMaxSamplesNum()
+        iMaxSamples = ulaSDKGetMaxSamplesNum()
 
         'Set Samples
-        ret = ulaSDKSetSamplesNum(ithreshold)
+        ret = ulaSDKSetSamplesNum(iMaxSamples)
 
         'Set Threshold
         ulaSDKThreshold(0, 1600)
@@ -79,7 +79,7 @@ Public Class Form1
         ulaSDKClearTrigger(m_LATrig)
 
         Dim iCh As Integer = 0
-        ret = ulaSDKSetChTrigger(m_LATrig, trigPos, iCh, LaSDK_Class.LA_TRIG_CHANGE, LaSDK_Class.TR_CONTINUE)
+        ret = ulaSDKSetChTrigger(m_LATrig, iLevel, iCh, LaSDK_Class.LA_TRIG_CHANGE, LaSDK_Class.TR_CONTINUE)
 
         ' iFreq is in Hz, so this is 200 MHz. iFreqHi stays 0 because the rate is below 4G.
         m_LATrig.iFreq = 200000000
