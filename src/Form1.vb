@@ -147,13 +147,13 @@ Public Class Form1
     ''' </summary>
     Private Sub ReadDataFromLA()
 
-        Dim ret As Boolean, iSignal As Integer = 8, iStartPos As Integer = 0
+        Dim ret As Boolean, iMSB As Integer = 8, iLSB As Integer = 0
 
         Dim iReadSize As Integer = ulaSDKGetSamplesNum() ' Get max sample
-        Dim iFlags As Integer = 0
+        Dim iStartPos As Integer = 0
         ReDim m_WaveData(iReadSize)
 
-        ret = ulaSDKGetBusData(iSignal, iStartPos, m_WaveData, iReadSize, iFlags)
+        ret = ulaSDKGetBusData(iMSB, iLSB, m_WaveData, iReadSize, iStartPos)
 
         If ret = True Then
             m_fHasData = True
