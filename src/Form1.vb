@@ -181,28 +181,28 @@ Public Class Form1
         Dim rect As Rectangle = Me.RectangleToClient(panelWaveform.RectangleToScreen(panelWaveform.ClientRectangle))
         ' Splits the frame into nine equal rows, one per channel. For the 407-pixel panel, (407 -
         ' 2) / 9 = 45 pixels per row.
-        Dim step_count As Integer = (rect.Height - 2) / 9, top, bottom, yHi, yLow As Integer
+        Dim rowHeight As Integer = (rect.Height - 2) / 9, rowTop, yHigh, yLow As Integer
         ' One point per pixel column, from 0 through rect.Width inclusive.
         Dim detectPoint(rect.Width) As Point
 
-        'Draw the rectangle to IGraphics
+        'Draw the rectangle to e.Graphics
         e.Graphics.DrawRectangle(Pens.Gray, rect)
 
         If m_fHasData Then
             For i As Integer = 0 To 8
-                yHi = rect.Top + 1 + step_count * i
-                yLow = yHi + 1
-                top = yHi + step_count - 1
+                rowTop = rect.Top + 1 + rowHeight * i
+                yHigh = rowTop + 1
+                yLow = rowTop + rowHeight - 1
                 For p As Integer = 0 To rect.Width
                     detectPoint(p).X = p + rect.Left
 
                     ' Bit i of each sample word is channel i, and column p shows sample p. A set
-                    ' bit maps to yLow near the row's top; a clear bit maps to top near its
+                    ' bit maps to yHigh near the row's top; a clear bit maps to yLow near its
                     ' bottom.
                     If ((m_WaveData(p) And (1 << i)) <> 0) Then
-                        detectPoint(p).Y = yLow
+                        detectPoint(p).Y = yHigh
                     Else
-                        detectPoint(p).Y = top
+                        detectPoint(p).Y = yLow
                     End If
                 Next
                 e.Graphics.DrawLines(Pens.Black, detectPoint)
