@@ -43,9 +43,9 @@ Public Class LaSDK_Class
     ''' Pairs a device ID, as returned by ulaSDKGetLaID, with a model name.
     ''' </summary>
     Public Structure HW_INFO
-        Public Sub New(first As Short, second As String)
-            wID = first
-            pName = second
+        Public Sub New(id As Short, name As String)
+            wID = id
+            pName = name
         End Sub
         Public wID As Short
         Public pName As String
