@@ -88,7 +88,7 @@ Public Class Form1
         m_LATrig.iTrPos = 100
         m_LATrig.iFlag = LaSDK_Class.TR_PRETRIG
 
-        '#Call ulaSDKCapture()
+        'Call ulaSDKCapture()
         If (ulaSDKCapture(m_LATrig)) Then
             m_iStep = Run_Step.LA_Capturing
             ' Timer1 polls for completion, so the UI thread is not blocked while the capture runs.
